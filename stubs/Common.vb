@@ -92,7 +92,7 @@ Namespace com.sap.bi.et.common.BExControls
             mSplash.Controls.Add(New Label With {.Dock = DockStyle.Fill, .TextAlign = Drawing.ContentAlignment.MiddleCenter, _
                 .Text = iApp.ToString & " " & If(iVersionInfo Is Nothing, "", iVersionInfo.FileVersion) & vbNewLine & iText})
             mSplash.Show()
-            mSplash.Refresh()
+            Application.DoEvents()
             Log.Push(Log.Level.Info, "Splash screen shown", Nothing)
         End Sub
 
