@@ -7,8 +7,9 @@ Public Class RDStartupTests
     ''' Starts the built starter in a temp folder of its own, with the appSettings iSettings (the
     ''' shipped ones where Nothing) and the logon system iSystem of server version iVersion. Reads
     ''' its output until a line holds iUntil, or until it ends where iUntil is Nothing, then ends it.
+    ''' Without iDisplay it starts with no DISPLAY, so that no window can be made.
     ''' </summary>
-    Private Function Start(ByVal iSettings As String, ByVal iSystem As String, ByVal iVersion As String, ByVal iUntil As String) As String
+    Private Function Start(ByVal iSettings As String, ByVal iSystem As String, ByVal iVersion As String, ByVal iUntil As String, Optional ByVal iDisplay As Boolean = True) As String
         Dim mBuild As String = Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "src", "bin", "Debug", "net48")
         mFolder = Directory.CreateTempSubdirectory().FullName
         For Each mFile In Directory.GetFiles(mBuild)
@@ -21,6 +22,7 @@ Public Class RDStartupTests
         mInfo.Environment("TMPDIR") = mFolder
         mInfo.Environment("LOGON_SYSTEM") = iSystem
         mInfo.Environment("LOGON_SERVER_VERSION") = iVersion
+        If Not iDisplay Then mInfo.Environment.Remove("DISPLAY")
         Dim mOutput As New Text.StringBuilder
         Using mProcess As Process = Process.Start(mInfo)
             Dim mReader As Task = Task.Run(Sub()
@@ -75,5 +77,12 @@ Public Class RDStartupTests
     <Fact>
     Public Sub SplashscreenFalseShowsNoSplash()
         Assert.DoesNotContain("Splash screen shown", Start("<add key=""Splashscreen"" value=""false"" />", "Q71", "7010", "Report Designer opened"))
+    End Sub
+
+    <Fact>
+    Public Sub UnhandledErrorIsPushedToTheTrace()
+        ' Without a display the splash window throws, and only the registered handlers catch it.
+        Start(Nothing, "Q71", "7010", Nothing, False)
+        Assert.Contains(File.ReadAllLines(Path.Combine(mFolder, "RD.trc")), Function(iLine) iLine.StartsWith("Error:"))
     End Sub
 End Class
