@@ -15,7 +15,7 @@ Public Class RDStartupTests
         For Each mFile In Directory.GetFiles(mBuild)
             File.Copy(mFile, Path.Combine(mFolder, Path.GetFileName(mFile)))
         Next
-        Dim mExe As String = Path.Combine(mFolder, "comsapbietReportDesignerRDStarte.exe")
+        Dim mExe As String = Path.Combine(mFolder, "com.sap.bi.et.ReportDesigner.RDStarter.exe")
         If iSettings IsNot Nothing Then File.WriteAllText(mExe & ".config", "<configuration><appSettings>" & iSettings & "</appSettings></configuration>")
 
         Dim mInfo As New ProcessStartInfo("mono", mExe) With {.RedirectStandardOutput = True, .WorkingDirectory = mFolder}
