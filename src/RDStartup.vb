@@ -135,7 +135,7 @@ Public Class RDStartup
 
         'Now the new signature of the logon function is called.
         'The creation of the connection and the login is done inside
-        Dim mConnection As BExSAPConnection = CommunicationFactory.LogOn(mAutonomousFlag, mInstNumber, _
+        CommunicationFactory.LogOn(mAutonomousFlag, mInstNumber, _
                 mAutologon, mAlreadyLoggedOn, BExSAPConnection.BExDebugLevel.Undefined)
 
         ' Success is judged only by the factory's Connected state after the call.
